@@ -2,7 +2,7 @@ Module modREST
     Private msModuleName As String = "modREST"
     Private iCheck As Integer = 10
 
-    Public gsWebServicePath As String = "https://crm.example/monitor/rest/"
+    Public gsWebServicePath As String = My.Settings.WebServicePath
 
     Public Enum RestModule_enum
         Version
@@ -373,8 +373,6 @@ Module modREST
         Dim dt As New DataTable
 
         Try
-
-            sURL = "http://crm.example/rest/info.php?uid=1"
 
             Dim Url As String = sURL
 

@@ -43,6 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://crm.example/monitor/rest/")> _
+        Public ReadOnly Property WebServicePath() As String
+            Get
+                Return CType(Me("WebServicePath"), String)
+            End Get
+        End Property
     End Class
 End Namespace
 

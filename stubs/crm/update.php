@@ -1,0 +1,3 @@
+<?php
+// Stand-in for the CRM web service: the same as insert.php.
+require 'insert.php';
