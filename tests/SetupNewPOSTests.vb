@@ -1,5 +1,3 @@
-Imports Setup_NewPOS
-
 ''' <summary>
 ''' Runs against the CRM stand-in (stubs/) that tests/run starts. Mono's settings provider reads no
 ''' config file under the test host, so the path the WebServicePath setting gives is set here.
