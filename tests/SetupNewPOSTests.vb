@@ -67,26 +67,29 @@ Public Class SetupNewPOSTests
     Public Sub RESTRequest_PostsJsonWithTheMethodAndReturnsTheReply()
         Dim reply As String = RESTRequest(New Uri(gsWebServicePath & "info.php?uid=1"), Text.Encoding.UTF8.GetBytes("{""uid"":1}"), Method_enum.POST_en)
         Assert.Contains("""user_name"":""admin""", reply)
+        Assert.Contains("""user_name"":""admin""", RESTRequest(New Uri(gsWebServicePath & "info.php?uid=1"), New Byte() {}, Method_enum.GET_en))
     End Sub
 
     <Fact>
-    Public Sub RESTGetToDataTable_ReadsTheUserFromItsURL()
-        Dim dt As DataTable = RESTGetToDataTable(gsWebServicePath & "info.php?uid=1")
+    Public Sub RESTGetToDataTable_ReadsTheUserFromItsURL_WithCommasAndBracesInValues()
+        RESTUpdateFromQuery("DELETE FROM users WHERE id = 8")
+        RESTInsert("users", New Specialized.NameValueCollection From {{"id", "8"}, {"user_name", "anne"}, {"last_name", "Martin, {Jr.} [2]"}})
+        Dim dt As DataTable = RESTGetToDataTable(gsWebServicePath & "info.php?uid=8")
         Assert.Equal({"id", "user_name", "first_name", "last_name", "status"}, dt.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
         Assert.Equal(1, dt.Rows.Count)
-        Assert.Equal("admin", dt.Rows(0)("user_name"))
-        Assert.Equal("Martin", dt.Rows(0)("last_name"))
+        Assert.Equal("anne", dt.Rows(0)("user_name"))
+        Assert.Equal("Martin, {Jr.} [2]", dt.Rows(0)("last_name"))
     End Sub
 
     <Fact>
-    Public Sub DataTableToText_JoinsFromTheSecondColumn_AndEmptyGivesEmpty()
+    Public Sub DataTableToText_JoinsEveryColumnAndRow_AndEmptyGivesEmpty()
         Dim dt As New DataTable
         dt.Columns.Add("id")
         dt.Columns.Add("name")
         dt.Columns.Add("number")
         dt.Rows.Add("x", "Chez Marcel", "215")
         dt.Rows.Add("y", "Le Petit Bistro", "102")
-        Assert.Equal("Chez Marcel^%^%215^^%^Le Petit Bistro^%^%102", DataTableToText(dt))
+        Assert.Equal("x^%^%Chez Marcel^%^%215^^%^y^%^%Le Petit Bistro^%^%102", DataTableToText(dt))
         Assert.Equal("", DataTableToText(New DataTable))
     End Sub
 

@@ -17,7 +17,7 @@ Public Class frmMain
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         Finally
             ' Runs on every path, errors included.
             Me.Close()

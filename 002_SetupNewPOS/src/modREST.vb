@@ -51,7 +51,7 @@ Module modREST
 
                     Dim iCol As Integer
                     myLine = myLine
-                    For iCol = 1 To dt.Columns.Count - 1
+                    For iCol = 0 To dt.Columns.Count - 1
                         myLine = myLine & dt.Rows(iRows)(iCol).ToString & "^%^%"
                     Next
 
@@ -123,16 +123,16 @@ Module modREST
                     RESTCheck = True
                 Else
                     iCheck = iCheck - 1
-                    If iCheck <= 0 Then Exit Function
+                    If iCheck <= 0 Then iCheck = 5 : Exit Function
                     RESTCheck = RESTCheck()
                 End If
             End Using
 
         Catch ex As Exception
-            iCheck = iCheck - 1
-            If iCheck <= 0 Then Exit Function
-            RESTCheck = RESTCheck()
             WriteToErrorLog(msModuleName, "RESTCheck", ex.Message)
+            iCheck = iCheck - 1
+            If iCheck <= 0 Then iCheck = 5 : Exit Function
+            RESTCheck = RESTCheck()
         End Try
 
     End Function
@@ -312,7 +312,7 @@ Module modREST
                 Case Method_enum.HEAD_e
                     sMethodName = "HEAD"
                 Case Method_enum.OPTION_e
-                    sMethodName = "OPTION"
+                    sMethodName = "OPTIONS"
                 Case Method_enum.PATCH_e
                     sMethodName = "PATCH"
                 Case Method_enum.POST_en
@@ -347,10 +347,13 @@ Module modREST
             Dim request = Net.WebRequest.Create(uri)
             request.ContentType = contentType
             request.Method = MethodName(MyMethod)
-            request.ContentLength = jsonDataBytes.Length
-            Dim stream = request.GetRequestStream()
-            stream.Write(jsonDataBytes, 0, jsonDataBytes.Length)
-            stream.Close()
+            ' GET and HEAD carry no body
+            If MyMethod <> Method_enum.GET_en AndAlso MyMethod <> Method_enum.HEAD_e Then
+                request.ContentLength = jsonDataBytes.Length
+                Dim stream = request.GetRequestStream()
+                stream.Write(jsonDataBytes, 0, jsonDataBytes.Length)
+                stream.Close()
+            End If
             Dim responseStream = request.GetResponse().GetResponseStream()
             Dim reader = New IO.StreamReader(responseStream)
             Dim outText = reader.ReadToEnd()
@@ -398,13 +401,13 @@ Module modREST
 
         Dim dt As New DataTable
 
-        Dim json As String = jsonString.Replace("[", "").Replace("]", "")
+        Dim json As String = String.Join("", SplitOutsideStrings(jsonString, "\[\]"))
 
-        Dim curlyBracket() = json.Split("}")
+        Dim curlyBracket() = SplitOutsideStrings(json, "}")
         Dim colNames As New List(Of String)
 
         For Each cBrack As String In curlyBracket
-            Dim items() = cBrack.Replace("{", "").Replace("}", "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim items() = SplitOutsideStrings(cBrack, ",{}")
             For Each item As String In items
                 Try
                     Dim iPos As Integer = item.IndexOf(":")
@@ -431,7 +434,7 @@ Module modREST
 
 
         For Each curBrack As String In curlyBracket
-            Dim items() = curBrack.Replace("{", "").Replace("}", "").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim items() = SplitOutsideStrings(curBrack, ",{}")
 
             Dim row As DataRow
             row = dt.NewRow()
@@ -445,6 +448,7 @@ Module modREST
                     row.Item(columnName) = colVal
 
                 Catch ex As Exception
+                    WriteToErrorLog(msModuleName, "ConvertJSONToDataTable", ex.Message)
                 End Try
 
             Next
@@ -459,5 +463,9 @@ Module modREST
 
     End Function
 
+    Private Function SplitOutsideStrings(sText As String, sSeparators As String) As String()
+        ' The non-empty pieces between the separators; a quoted string stays whole, whatever it holds
+        Return Text.RegularExpressions.Regex.Matches(sText, "(?:""(?:[^""\\]|\\.)*""|[^""" & sSeparators & "])+").Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Value).ToArray()
+    End Function
 
 End Module
