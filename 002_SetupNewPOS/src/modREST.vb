@@ -101,8 +101,8 @@ Module modREST
 
     End Function
 
-    Public Function ValidateRemoteCertificate(sender As Object, certificate As Object, chain As Object, sslPolicyErrors As Object, Optional Object1 As Object = Nothing, Optional Object2 As Object = Nothing, Optional Object3 As Object = Nothing, Optional Object4 As Object = Nothing, Optional Object5 As Object = Nothing, Optional Object6 As Object = Nothing) As Boolean
-        Return TypeOf sslPolicyErrors Is Net.Security.SslPolicyErrors AndAlso CType(sslPolicyErrors, Net.Security.SslPolicyErrors) = Net.Security.SslPolicyErrors.None
+    Public Function ValidateRemoteCertificate(sender As Object, certificate As Security.Cryptography.X509Certificates.X509Certificate, chain As Security.Cryptography.X509Certificates.X509Chain, sslPolicyErrors As Net.Security.SslPolicyErrors) As Boolean
+        Return sslPolicyErrors = Net.Security.SslPolicyErrors.None
     End Function
 
     Public Function RESTCheck() As Boolean
