@@ -41,7 +41,6 @@ Public Class frmPickRestaurant
     End Function
     Private Sub LoadMyList()
 
-        Dim bErrCode As Boolean = False
         Dim dt As DataTable = New DataTable
 
         Try

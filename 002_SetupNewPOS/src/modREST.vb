@@ -50,7 +50,6 @@ Module modREST
                 For iRows As Integer = 0 To dt.Rows.Count - 1
 
                     Dim iCol As Integer
-                    myLine = myLine
                     For iCol = 0 To dt.Columns.Count - 1
                         myLine = myLine & dt.Rows(iRows)(iCol).ToString & "^%^%"
                     Next
@@ -283,7 +282,6 @@ Module modREST
                             dt.Columns.Add(columnValues(k))
                         Next
                     Else
-                        Dim drRow As DataRow = dt.NewRow()
                         dt.Rows.Add(columnValues)
                     End If
                 Next
@@ -377,13 +375,11 @@ Module modREST
 
         Try
 
-            Dim Url As String = sURL
-
             Using wc As New System.Net.WebClient
                 System.Net.ServicePointManager.Expect100Continue = True
                 System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12 Or System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls
                 System.Net.ServicePointManager.ServerCertificateValidationCallback = AddressOf ValidateRemoteCertificate
-                Dim json As String = wc.DownloadString(Url)
+                Dim json As String = wc.DownloadString(sURL)
 
                 dt = ConvertJSONToDataTable(json)
             End Using
@@ -413,7 +409,6 @@ Module modREST
                     Dim iPos As Integer = item.IndexOf(":")
 
                     Dim columnName As String = item.Substring(0, iPos - 1)
-                    Dim colVal As String = item.Substring(iPos + 1)
                     If Not colNames.Contains(columnName) Then
                         colNames.Add(columnName.Replace("\""", """").Replace("""", ""))
                     End If
