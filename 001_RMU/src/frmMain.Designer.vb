@@ -26,7 +26,7 @@ Partial Class frmMain
         Me.NetworkIP = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
-        Me.lblExprectedRMU = New System.Windows.Forms.Label()
+        Me.lblExpectedRMU = New System.Windows.Forms.Label()
         Me.SuspendLayout()
         '
         'NetworkIP
@@ -56,14 +56,14 @@ Partial Class frmMain
         Me.Label3.TabIndex = 3
         Me.Label3.Text = "Expected RMU Url"
         '
-        'lblExprectedRMU
+        'lblExpectedRMU
         '
-        Me.lblExprectedRMU.AutoSize = True
-        Me.lblExprectedRMU.Location = New System.Drawing.Point(131, 47)
-        Me.lblExprectedRMU.Name = "lblExprectedRMU"
-        Me.lblExprectedRMU.Size = New System.Drawing.Size(40, 13)
-        Me.lblExprectedRMU.TabIndex = 2
-        Me.lblExprectedRMU.Text = "0.0.0.0"
+        Me.lblExpectedRMU.AutoSize = True
+        Me.lblExpectedRMU.Location = New System.Drawing.Point(131, 47)
+        Me.lblExpectedRMU.Name = "lblExpectedRMU"
+        Me.lblExpectedRMU.Size = New System.Drawing.Size(40, 13)
+        Me.lblExpectedRMU.TabIndex = 2
+        Me.lblExpectedRMU.Text = "0.0.0.0"
         '
         'frmMain
         '
@@ -71,7 +71,7 @@ Partial Class frmMain
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(278, 85)
         Me.Controls.Add(Me.Label3)
-        Me.Controls.Add(Me.lblExprectedRMU)
+        Me.Controls.Add(Me.lblExpectedRMU)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.NetworkIP)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
@@ -88,6 +88,6 @@ Partial Class frmMain
     Friend WithEvents NetworkIP As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents lblExprectedRMU As System.Windows.Forms.Label
+    Friend WithEvents lblExpectedRMU As System.Windows.Forms.Label
 
 End Class

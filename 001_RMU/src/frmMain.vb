@@ -42,8 +42,8 @@ Public Class frmMain
                     End If
                     ' InStr is 1-based, so the cut keeps the first dot; 110.x yields "110." and
                     ' does not match.
-                    Dim cbad As String = ipheal.ToString().Substring(0, InStr(ipheal.ToString(), ".")).Trim()
-                    If cbad = "10." Then
+                    Dim firstOctet As String = ipheal.ToString().Substring(0, InStr(ipheal.ToString(), ".")).Trim()
+                    If firstOctet = "10." Then
                         NetworkIP.Text = ipheal.ToString()
                         Exit For
                     End If

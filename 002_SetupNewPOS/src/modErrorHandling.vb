@@ -11,7 +11,7 @@ Module modErrorHandling
     ''' Never throws, since any write failure just returns False, so it can be called from Catch
     ''' blocks. ERL is 0 unless the caller's code has numbered lines.
     ''' </summary>
-    Public Function WriteToErrorLog(ByVal sModulemName As String, ByVal sRoutine As String, ByVal sText As String, Optional ByVal ERL As Long = 0) As Boolean
+    Public Function WriteToErrorLog(ByVal sModuleName As String, ByVal sRoutine As String, ByVal sText As String, Optional ByVal ERL As Long = 0) As Boolean
 
         Dim bErrCode As Boolean = False
 
@@ -23,7 +23,7 @@ Module modErrorHandling
 
             InfoWrite = ""
             InfoWrite = InfoWrite & "Date/Time: " & Format(Now, "yyyy-MM-dd HH:mm:ss") & vbCrLf
-            InfoWrite = InfoWrite & "Module Name: " & sModulemName & vbCrLf
+            InfoWrite = InfoWrite & "Module Name: " & sModuleName & vbCrLf
             InfoWrite = InfoWrite & "Routine: " & sRoutine & vbCrLf
             InfoWrite = InfoWrite & "Line Number: " & ERL & vbCrLf
             InfoWrite = InfoWrite & "Message: " & sText & vbCrLf
